@@ -872,14 +872,15 @@ Skip:
         ' Deleting all _P, _P.txt and _P.if in directory
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(WorkingDirectory, FileIO.SearchOption.SearchTopLevelOnly, "*_P")
             ' These deletions sit outside any Try, so an exception here reaches the caller instead
-            ' of the log.
-            My.Computer.FileSystem.DeleteFile(foundFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            ' of the log. FileIO.FileSystem is what My.Computer.FileSystem hands on to; under Mono the
+            ' latter deletes a directory of that name instead of the file.
+            FileIO.FileSystem.DeleteFile(foundFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
         Next
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(WorkingDirectory, FileIO.SearchOption.SearchTopLevelOnly, "*_P.txt")
-            My.Computer.FileSystem.DeleteFile(foundFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            FileIO.FileSystem.DeleteFile(foundFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
         Next
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(WorkingDirectory, FileIO.SearchOption.SearchTopLevelOnly, "*_P.if")
-            My.Computer.FileSystem.DeleteFile(foundFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            FileIO.FileSystem.DeleteFile(foundFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
         Next
 
     End Function
