@@ -12,7 +12,7 @@ namespace elsdk
         /// <summary>The one TCP port the stand-in scale listens on.</summary>
         public const int ScalePort = 5001;
 
-        public readonly List<string> Devices = new List<string>();
+        readonly List<string> devices = new List<string>();
         public bool Multithreading;
         public string Host;
         public int Mode;
@@ -21,7 +21,7 @@ namespace elsdk
         /// <summary>Resets the device side: the devices, the host and the transfer settings.</summary>
         public void Clear()
         {
-            Devices.Clear();
+            devices.Clear();
             Multithreading = false;
             Host = null;
             Mode = 0;
@@ -30,7 +30,7 @@ namespace elsdk
 
         public void AddDevice(string device)
         {
-            Devices.Add(device);
+            devices.Add(device);
         }
 
         /// <summary>
