@@ -2,7 +2,6 @@ using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
-using System.Threading.Tasks;
 using elsdk;
 using TestSupport;
 using Xunit;
@@ -26,13 +25,12 @@ namespace BriraFen.Tests
             scale.Start();
             try
             {
-                Task<string> received = Task.Run(() =>
-                {
-                    using (TcpClient client = scale.AcceptTcpClient())
-                        return new StreamReader(client.GetStream(), Encoding.UTF8).ReadToEnd();
-                });
                 exitCode = ExeRunner.Run("BriraFen.exe", arguments, dir, out output);
-                return received.Result;
+                // The connection waits in the listener's backlog; the sender has closed it.
+                if (!scale.Pending())
+                    return "";
+                using (TcpClient client = scale.AcceptTcpClient())
+                    return new StreamReader(client.GetStream(), Encoding.UTF8).ReadToEnd();
             }
             finally
             {

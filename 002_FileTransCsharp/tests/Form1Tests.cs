@@ -4,7 +4,6 @@ using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
-using System.Threading.Tasks;
 using System.Windows.Forms;
 using Xunit;
 
@@ -50,13 +49,12 @@ namespace FileTrans_Csharp.Tests
             scale.Start();
             try
             {
-                Task<string> received = Task.Run(() =>
-                {
-                    using (TcpClient client = scale.AcceptTcpClient())
-                        return new StreamReader(client.GetStream(), Encoding.UTF8).ReadToEnd();
-                });
                 ((Button)form.Controls["btnSendPLU"]).PerformClick();
-                return received.Result;
+                // The connection waits in the listener's backlog; the sender has closed it.
+                if (!scale.Pending())
+                    return "";
+                using (TcpClient client = scale.AcceptTcpClient())
+                    return new StreamReader(client.GetStream(), Encoding.UTF8).ReadToEnd();
             }
             finally
             {
