@@ -1,6 +1,4 @@
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
 using System.Text;
 using elsdk;
 using TestSupport;
@@ -18,24 +16,15 @@ namespace BriraFen.Tests
                 "code\tname1\tprice\tdept\n1001\t苹果\t12.5\t3\n#1003\tskipped\t1\t1\n1002\tPear\t0.99\t4\n", new UTF8Encoding(true));
         }
 
-        // Runs BriraFen against a TcpListener standing in for the scale; returns what it received.
+        // Runs BriraFen against the stand-in scale; returns what it received.
         string SendToScale(string arguments, out int exitCode, out string output)
         {
-            var scale = new TcpListener(IPAddress.Loopback, TInterfaceBase.ScalePort);
-            scale.Start();
-            try
-            {
-                exitCode = ExeRunner.Run("BriraFen.exe", arguments, dir, out output);
-                // The connection waits in the listener's backlog; the sender has closed it.
-                if (!scale.Pending())
-                    return "";
-                using (TcpClient client = scale.AcceptTcpClient())
-                    return new StreamReader(client.GetStream(), Encoding.UTF8).ReadToEnd();
-            }
-            finally
-            {
-                scale.Stop();
-            }
+            int code = 0;
+            string printed = null;
+            string received = ScaleListener.Receive(TInterfaceBase.ScalePort, () => code = ExeRunner.Run("BriraFen.exe", arguments, dir, out printed));
+            exitCode = code;
+            output = printed;
+            return received;
         }
 
         [Fact]

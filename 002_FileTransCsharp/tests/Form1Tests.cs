@@ -1,10 +1,8 @@
 using System;
 using System.IO;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
-using System.Text;
 using System.Windows.Forms;
+using TestSupport;
 using Xunit;
 
 namespace FileTrans_Csharp.Tests
@@ -45,21 +43,7 @@ namespace FileTrans_Csharp.Tests
         // Clicks 传输数据 while the scale listens; returns what the scale received.
         string SendToScale()
         {
-            var scale = new TcpListener(IPAddress.Loopback, 20304);
-            scale.Start();
-            try
-            {
-                ((Button)form.Controls["btnSendPLU"]).PerformClick();
-                // The connection waits in the listener's backlog; the sender has closed it.
-                if (!scale.Pending())
-                    return "";
-                using (TcpClient client = scale.AcceptTcpClient())
-                    return new StreamReader(client.GetStream(), Encoding.UTF8).ReadToEnd();
-            }
-            finally
-            {
-                scale.Stop();
-            }
+            return ScaleListener.Receive(20304, () => ((Button)form.Controls["btnSendPLU"]).PerformClick());
         }
 
         [Fact]
