@@ -69,9 +69,9 @@ Class TestConnect_LIB
         If Utilities_LIB.VerifyFileExistence_FUNC(WorkingDirectory, "SWC_BAT.EXE|FCE32.DLL|SXASCII.EXE") = 1 Then Return Nothing
 
 
-        ' A leftover "ware" from an earlier run would make the existence check below report scales
+        ' A leftover "WARE" from an earlier run would make the existence check below report scales
         ' that did not answer this time.
-        If File.Exists(WorkingDirectory + "ware") = True Then File.Delete(WorkingDirectory + "ware")
+        If File.Exists(WorkingDirectory + "WARE") = True Then File.Delete(WorkingDirectory + "WARE")
 
         'START: Getting connected scales
         If GenerateSwcVor_LIB.GenerateSwcVor_FUNC(WorkingDirectory) = 1 Then Return Nothing
@@ -143,7 +143,7 @@ Class TestConnect_LIB
         ' and Nothing is returned.
         If Utilities_LIB.GenerateStatusCSVFile_FUNC(WorkingDirectory, OnlineDevices_MVAR, OfflineDevices_MVAR) = 1 Then Return Nothing
         ' A cleanup failure returns Nothing even though the status file is already written.
-        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.if|WARE.txt|ware|SxCOM_LIB.err") = 1 Then Return Nothing
+        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.IF|WARE.txt|WARE|SxCOM_LIB.err") = 1 Then Return Nothing
         Return Returnvalue_MVAR
 
 Endfunc:
@@ -172,7 +172,7 @@ Endfunc:
         If Utilities_LIB.VerifyFileExistence_FUNC(WorkingDirectory, "SWC_BAT.EXE|FCE32.DLL|SXASCII.EXE") = 1 Then Return Nothing
 
 
-        If File.Exists(WorkingDirectory + "ware") = True Then File.Delete(WorkingDirectory + "ware")
+        If File.Exists(WorkingDirectory + "WARE") = True Then File.Delete(WorkingDirectory + "WARE")
 
         'START: Getting connected scales
         If GenerateSwcVor_LIB.GenerateSwcVor_FUNC(WorkingDirectory) = 1 Then Return Nothing
@@ -222,7 +222,7 @@ Endfunc:
 
         Returnvalue_MVAR = "ON:" + OnlineDevices_MVAR + "|OFF:" + OfflineDevices_MVAR
         If Utilities_LIB.GenerateStatusCSVFile_FUNC(WorkingDirectory, OnlineDevices_MVAR, OfflineDevices_MVAR) = 1 Then Return Nothing
-        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.if|WARE.txt|ware|SxCOM_LIB.err") = 1 Then Return Nothing
+        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.IF|WARE.txt|WARE|SxCOM_LIB.err") = 1 Then Return Nothing
         Return Returnvalue_MVAR
 
     End Function
@@ -269,7 +269,7 @@ Endfunc:
         If Utilities_LIB.VerifyModemParameters_FUNC(WorkingDirectory, COMPort, BaudRate, DataBits, StopBitsSingle, ParityChar, BlockCheck, ModemNo) = 1 Then Return Nothing
         If Utilities_LIB.VerifyFileExistence_FUNC(WorkingDirectory, "SWC_BAT.EXE|FCE32.DLL|SXASCII.EXE") = 1 Then Return Nothing
 
-        If File.Exists(WorkingDirectory + "ware") = True Then File.Delete(WorkingDirectory + "ware")
+        If File.Exists(WorkingDirectory + "WARE") = True Then File.Delete(WorkingDirectory + "WARE")
 
         'START: Getting connected scales
         If GenerateSwcVor_LIB.GenerateSwcVor_FUNC(WorkingDirectory) = 1 Then Return Nothing
@@ -317,7 +317,7 @@ Endfunc:
 
         Returnvalue_MVAR = "ON:" + OnlineDevices_MVAR + "|OFF:" + OfflineDevices_MVAR
         If Utilities_LIB.GenerateStatusCSVFile_FUNC(WorkingDirectory, OnlineDevices_MVAR, OfflineDevices_MVAR) = 1 Then Return Nothing
-        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.if|WARE.txt|ware|SxCOM_LIB.err") = 1 Then Return Nothing
+        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.IF|WARE.txt|WARE|SxCOM_LIB.err") = 1 Then Return Nothing
         Return Returnvalue_MVAR
 
 Endfunc:
@@ -348,7 +348,7 @@ Endfunc:
         If Utilities_LIB.VerifyFileExistence_FUNC(WorkingDirectory, "SWC_BAT.EXE|FCE32.DLL|SXASCII.EXE") = 1 Then Return Nothing
 
 
-        If File.Exists(WorkingDirectory + "ware") = True Then File.Delete(WorkingDirectory + "ware")
+        If File.Exists(WorkingDirectory + "WARE") = True Then File.Delete(WorkingDirectory + "WARE")
 
         'START: Getting connected scales
         If GenerateSwcVor_LIB.GenerateSwcVor_FUNC(WorkingDirectory) = 1 Then Return Nothing
@@ -396,7 +396,7 @@ Endfunc:
 
         Returnvalue_MVAR = "ON:" + OnlineDevices_MVAR + "|OFF:" + OfflineDevices_MVAR
         If Utilities_LIB.GenerateStatusCSVFile_FUNC(WorkingDirectory, OnlineDevices_MVAR, OfflineDevices_MVAR) = 1 Then Return Nothing
-        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.if|WARE.txt|ware|SxCOM_LIB.err") = 1 Then Return Nothing
+        If Utilities_LIB.DelFiles_FUNC(WorkingDirectory, "WARE.IF|WARE.txt|WARE|SxCOM_LIB.err") = 1 Then Return Nothing
         Return Returnvalue_MVAR
 
     End Function

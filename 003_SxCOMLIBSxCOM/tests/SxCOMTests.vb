@@ -48,10 +48,13 @@ Public Class SxCOMTests
 
     <Fact>
     Public Sub TestConnectFailures()
+        OnScales("WARE", "1111" & New String("0"c, 28) & vbCrLf & "0101" & New String("0"c, 28) & vbCrLf)
         Dim Scales As New TestConnect()
 
-        Assert.Equal("ON:0|OFF:0", Scales.Ethernet(WorkingDirectory, "127.0.0.1", 3001))
+        Assert.Equal("ON:29,31|OFF:30,32", Scales.Ethernet(WorkingDirectory, "127.0.0.1", 3001))
+        Assert.Equal("ON:0|OFF:0", Scales.Ethernet(WorkingDirectory, "127.0.0.8", 3001))
         Assert.Equal({"0", "0"}, File.ReadAllLines(WorkingFile("Status.csv")))
+        Assert.False(File.Exists(WorkingFile("WARE")) OrElse File.Exists(WorkingFile("WARE.IF")))
 
         Assert.Null(Scales.Ethernet(WorkingDirectory, "127.0.0.256", 3001))
         Assert.EndsWith("| Invalid IP Address.", File.ReadAllText(WorkingFile("SxCOM_LIB.err")).TrimEnd())
