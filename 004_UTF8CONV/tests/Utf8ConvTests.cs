@@ -27,6 +27,15 @@ namespace UTF8_CONV.Tests
             Assert.Equal("Grüße\r\n价格" + Environment.NewLine + Environment.NewLine, Encoding.UTF8.GetString(written));
             Assert.False(File.Exists(Path.Combine(dir, "dummy.txt")));
             Assert.Contains("UTF8_CONV     version 1.0.0.0", output);
+
+            // A subfolder, then the same into the existing folder; Mono splits the arguments as a
+            // shell does, so the quotes keep the backslash.
+            for (int run = 0; run < 2; run++)
+            {
+                Assert.Equal(0, Run("/in.txt '/sub\\out.txt'", out output));
+                Assert.Equal(written, File.ReadAllBytes(Path.Combine(dir, "sub", "out.txt")));
+                Assert.Contains("Usage:", output);
+            }
         }
 
         [Fact]

@@ -89,11 +89,11 @@ namespace UTF8_CONV
 						// part becomes empty and no directory is created.
 						text6 = Conversions.ToString(Strings.InStrRev(text5, "\\", -1, CompareMethod.Binary));
 						text3 = Strings.Left(text5, Conversions.ToInteger(text6));
-						if (Operators.CompareString(text3, null, false) != 0 && !Directory.Exists(text3))
+						if (Operators.CompareString(text3, null, false) != 0 && !Directory.Exists(FileSystem.CurDir() + "\\" + text3))
 						{
 							try
 							{
-								Directory.CreateDirectory(text3);
+								Directory.CreateDirectory(FileSystem.CurDir() + "\\" + text3);
 							}
 							catch (Exception ex)
 							{
