@@ -11,7 +11,7 @@ namespace FileTrans_Csharp.Tests
     // FileTrans library and a TcpListener on 127.0.0.1:20304 as the scale.
     public class Form1Tests : IDisposable
     {
-        const string Record = "1,000012,350,苹果,Apple";
+        const string Record = "1,12,350,苹果,Apple";
         readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName;
         readonly string startDir = Environment.CurrentDirectory;
         Form1 form;
@@ -40,10 +40,10 @@ namespace FileTrans_Csharp.Tests
 
         string[] Log => ((ListBox)form.Controls["ListBoxResult"]).Items.Cast<string>().ToArray();
 
-        // Clicks 传输数据 while the scale listens; returns what the scale received.
-        string SendToScale()
+        // Clicks 传输数据 while the scale listens on port; returns what the scale received.
+        string SendToScale(int port = 20304)
         {
-            return ScaleListener.Receive(20304, () => ((Button)form.Controls["btnSendPLU"]).PerformClick());
+            return ScaleListener.Receive(port, () => ((Button)form.Controls["btnSendPLU"]).PerformClick());
         }
 
         [Fact]
@@ -59,6 +59,14 @@ namespace FileTrans_Csharp.Tests
             Assert.Equal(expected, received);
             Assert.Equal(1, ((NumericUpDown)form.Controls["nudPluCount"]).Value);
             Assert.Equal(new[] { "State: Connected    IP:127.0.0.1", "Send PLU- IP:127.0.0.1  Completed" }, Log);
+        }
+
+        [Fact]
+        public void SendsToThePortOfTheIni()
+        {
+            Start("Scale_Ip=127.0.0.1\r\nScale_Port=20305\r\nScale_File=PLU.txt\r\n");
+
+            Assert.StartsWith("1000012350", SendToScale(20305));
         }
 
         [Fact]

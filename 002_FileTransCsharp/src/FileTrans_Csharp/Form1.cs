@@ -161,6 +161,14 @@ namespace FileTrans_Csharp
             int nReturn = 0;
             string strState = "State: ";
 
+            // As in CallBackRecvEvent, a call from the library's thread is run again on the UI
+            // thread, which alone may touch the log.
+            if (this.InvokeRequired)
+            {
+                nReturn = (int)this.Invoke(InvokedStateEvent, sScaleIP, ScaleID, nState, sData);
+                return nReturn;
+            }
+
             // Only connection and send failures are logged; state 54 and unknown codes are
             // dropped.
             switch (nState)
@@ -238,7 +246,8 @@ namespace FileTrans_Csharp
 
         /// <summary>
         /// Fields are joined without separators. The counter i is 1-based, so i == 2 is
-        /// arrFerSplitData[1], and fields from the 44th onward are padded to 54 bytes each.
+        /// arrSplitData[1], a number zero-padded to six digits, and fields from the 44th onward
+        /// are padded to 54 bytes each.
         /// </summary>
         private string MakePLUSampleData_V02(string str)
         {
@@ -251,7 +260,7 @@ namespace FileTrans_Csharp
             {
                 if (i == 2)
                 {
-                    sReturnData += String.Format("{0:000000}", arrSplitData[1]);
+                    sReturnData += String.Format("{0:000000}", Convert.ToInt32(arrSplitData[1]));
                 }
                 else if (i >= 44)
                 {
@@ -350,7 +359,7 @@ namespace FileTrans_Csharp
             int nScaleId = 0;
             string strReturn = "";
 
-            nScaleId = ConnectionEx(sIP, 20304, -1, nModel, sVersion);
+            nScaleId = ConnectionEx(sIP, nPort, -1, nModel, sVersion);
 
             // Scale ids below 1 mean the connection failed.
             if (nScaleId < 1)
