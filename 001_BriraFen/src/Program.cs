@@ -30,6 +30,7 @@ namespace BriraFen
             FileStream fs = new FileStream(filename, FileMode.Open, FileAccess.Read);
             BinaryReader br = new BinaryReader(fs);
             Byte[] buffer = br.ReadBytes(2);
+            br.Close();
 
             // A file shorter than two bytes makes buffer[1] throw here; in ParseFileAndWrite that
             // exception reaches the catch in Main and ends the run with -1.
@@ -187,17 +188,16 @@ namespace BriraFen
             String input;  
             while ((input = sr.ReadLine()) != null)  
             {  
-                // Trim returns a new string and the result is dropped, so input keeps its spaces;
-                // a line whose "#" follows leading spaces is not skipped as a comment.
-                input.Trim();
-                if(input.StartsWith("#"))
+                // Only spaces are trimmed: a leading tab marks an empty first column. A line whose
+                // "#" follows leading spaces is a comment too, and a blank line is no record.
+                input = input.Trim(' ');
+                if(input.StartsWith("#") || input.Length == 0)
                     continue;
 
                 String[] split_line = input.Split('\t');
                 i = 0;
               
-                // A new PLU record is added for every non-comment data line, including an empty
-                // one, before any field is parsed.
+                // A new PLU record is added for every data line before any field is parsed.
                 tplu.Add();
                
                 foreach (string str in split_line) 

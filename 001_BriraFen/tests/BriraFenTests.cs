@@ -13,7 +13,7 @@ namespace BriraFen.Tests
         public BriraFenTests()
         {
             File.WriteAllText(Path.Combine(dir, "plu.txt"),
-                "code\tname1\tprice\tdept\n1001\t苹果\t12.5\t3\n#1003\tskipped\t1\t1\n1002\tPear\t0.99\t4\n", new UTF8Encoding(true));
+                "code\tname1\tprice\tdept\n1001\t苹果\t12.5\t3\n#1003\tskipped\t1\t1\n1002\tPear\t0.99\t4\n\n", new UTF8Encoding(true));
         }
 
         // Runs BriraFen against the stand-in scale; returns what it received.
