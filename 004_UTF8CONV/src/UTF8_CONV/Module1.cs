@@ -101,20 +101,22 @@ namespace UTF8_CONV
 								Exception ex2 = ex;
 								Console.WriteLine(ex2.Message.ToString());
 								ProjectData.ClearProjectError();
+								Environment.Exit(1);
 							}
 						}
 						string text7 = null;
 						StreamReader streamReader = new StreamReader(FileSystem.CurDir() + "\\" + text4, Encoding.Default);
 						text7 = streamReader.ReadToEnd();
 						streamReader.Close();
-						// The text is routed through dummy.txt in the current folder; any existing
-						// file of that name is overwritten and then deleted.
-						StreamWriter streamWriter = new StreamWriter(FileSystem.CurDir() + "\\dummy.txt", false, Encoding.UTF8);
+						// The text is routed through a new temporary file, so no file of the user's
+						// is overwritten or deleted.
+						string dummy = Path.GetTempFileName();
+						StreamWriter streamWriter = new StreamWriter(dummy, false, Encoding.UTF8);
 						streamWriter.WriteLine(text7);
 						streamWriter.Close();
 						// Passing true lets the BOM written by Encoding.UTF8 pick the decoding on
 						// the read-back.
-						streamReader = new StreamReader(FileSystem.CurDir() + "\\dummy.txt", true);
+						streamReader = new StreamReader(dummy, true);
 						text7 = streamReader.ReadToEnd();
 						streamReader.Close();
 						// StreamWriter without an encoding writes UTF-8, with no BOM.
@@ -123,7 +125,7 @@ namespace UTF8_CONV
 						// more than the input.
 						streamWriter.WriteLine(text7);
 						streamWriter.Close();
-						File.Delete(FileSystem.CurDir() + "\\dummy.txt");
+						File.Delete(dummy);
 					}
 				}
 			}
