@@ -101,14 +101,23 @@ Friend Class ConvertData_LIB
                 If System.IO.File.Exists(WorkingDirectory & System.IO.Path.GetFileName(Formulafile)) Then
                     System.IO.File.Delete(WorkingDirectory & System.IO.Path.GetFileName(Formulafile))
                 End If
-                ' Same copy as for the input file, but a failure here is not logged.
+                ' Same copy as for the input file. Without it the tool would run with a missing or
+                ' stale formula, so a failure ends the call.
                 System.IO.File.Copy(Formulafile, WorkingDirectory & System.IO.Path.GetFileName(Formulafile))
             Catch
+                Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error writing formula file in current directory")
+                Return 1
             End Try
             SameFormulafileDir = False
         End If
 
         Dim sCurDir As String = CurDir()
+        Dim Result As Integer = 0
+
+        ' A log left by an earlier failed run would mark this run as failed too.
+        If System.IO.File.Exists(WorkingDirectory & "swc_err.log") Then
+            System.IO.File.Delete(WorkingDirectory & "swc_err.log")
+        End If
 
         'change directory to the working directory
         System.IO.Directory.SetCurrentDirectory(WorkingDirectory)
@@ -116,17 +125,21 @@ Friend Class ConvertData_LIB
         'Execute sxascii
         Try
             Dim p As Process
-            ' The switches are joined to the names with no space. For example, in.txt, out.txt and
-            ' f.frm give "/in1in.txt /out1out.txt f.frm".
-            p = Process.Start("sxascii.exe", "/in1" & System.IO.Path.GetFileName(Inputfile) & " /out1" & System.IO.Path.GetFileName(Outputfile) & " " & System.IO.Path.GetFileName(Formulafile))
+            ' The switches are joined to the names with no space, and each argument is quoted so
+            ' that a name with spaces stays whole. For example, in.txt, out.txt and f.frm give
+            ' "/in1in.txt" "/out1out.txt" "f.frm".
+            p = Process.Start("sxascii.exe", """/in1" & System.IO.Path.GetFileName(Inputfile) & """ ""/out1" & System.IO.Path.GetFileName(Outputfile) & """ """ & System.IO.Path.GetFileName(Formulafile) & """")
             p.WaitForExit()
-            ' sxascii.exe is judged by the same swc_err.log check as the transfer tool.
+            p.Close()
+            ' sxascii.exe is judged by the same swc_err.log check as the transfer tool. A failure
+            ' still removes the copies and restores the current directory below.
             If System.IO.File.Exists(Utilities_LIB.CheckSlash_FUNC(CurDir()) & "swc_err.log") Then
                 Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
-                Return 1
+                Result = 1
             End If
-        Catch
-            'No Action
+        Catch ex As Exception
+            Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
+            Result = 1
         End Try
 
         'Delete Input file and formula file from working directory
@@ -146,18 +159,20 @@ Friend Class ConvertData_LIB
         End If
         If SameOutputDir = False Then
             Try
-                If System.IO.File.Exists(System.IO.Path.GetFullPath(Outputfile)) Then System.IO.File.Delete(System.IO.Path.GetFullPath(Outputfile))
+                If System.IO.File.Exists(ini_outputfile) Then System.IO.File.Delete(ini_outputfile)
                 ' Moves the tool's output from the working folder to the full path resolved before
                 ' the directory change.
                 System.IO.File.Copy(Utilities_LIB.CheckSlash_FUNC(CurDir()) & System.IO.Path.GetFileName(Outputfile), ini_outputfile)
                 System.IO.File.Delete(Utilities_LIB.CheckSlash_FUNC(CurDir()) & System.IO.Path.GetFileName(Outputfile))
 
-            Catch
+            Catch ex As Exception
+                Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
+                Result = 1
             End Try
         End If
 
         System.IO.Directory.SetCurrentDirectory(sCurDir)
 
-        Return 0
+        Return Result
     End Function
 End Class

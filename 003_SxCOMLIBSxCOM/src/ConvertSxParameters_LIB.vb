@@ -17,7 +17,7 @@ Friend Class ConvertSxParameters_LIB
         Dim SalesDatas() As String = Nothing
         Dim SalesDatasLoopIndex As Integer
 
-        If VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 0
+        If VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 1
         WorkingDirectory = VerifyWorkingDirectory_FUNC(WorkingDirectory)
 
         If SalesData = Nothing Then GenerateErrorFile_FUNC(WorkingDirectory, "Invalid Sales Data.") : Return 1
@@ -112,6 +112,7 @@ Friend Class ConvertSxParameters_LIB
                 Try
                     Dim SxascicProcess As Process = Process.Start("Sxascii.exe", "/i" & SalesDatas(SalesDatasLoopIndex) & "_P.txt /o" & SalesDatas(SalesDatasLoopIndex) & "_P PAR_P.if")
                     SxascicProcess.WaitForExit()
+                    SxascicProcess.Close()
                 Catch ex As Exception
                     GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
                 End Try

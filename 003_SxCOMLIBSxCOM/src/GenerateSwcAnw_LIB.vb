@@ -52,7 +52,7 @@ Friend Class GenerateSwcAnw_LIB
             PrintLine(1, "/*")
             ' The field after BlockCheck stays empty here; Modem_FUNC writes T plus the modem
             ' number in that position, e.g. T3.
-            PrintLine(1, "D 2,S," & COMPort & "," & BaudRate & "," & DataBits & "," & StopBits & "," & Parity & "," & BlockCheck & ",,O,N,UHR,24,C,2,1,0,0,0,0,1,5,0,0,0,0")
+            PrintLine(1, "D 2,S," & COMPort & "," & BaudRate & "," & DataBits & "," & StopBits.ToString(Globalization.CultureInfo.InvariantCulture) & "," & Parity & "," & BlockCheck & ",,O,N,UHR,24,C,2,1,0,0,0,0,1,5,0,0,0,0")
             FileClose(1)
         Catch ex As Exception
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
@@ -177,7 +177,7 @@ Friend Class GenerateSwcAnw_LIB
             FileOpen(1, WorkingDirectory & "Swc_ANW.anw", OpenMode.Append, OpenAccess.ReadWrite, OpenShare.Shared)
             PrintLine(1, "/*   *** SWC_ANW.anw ***")
             PrintLine(1, "/*")
-            PrintLine(1, "D 2,S," & COMPort & "," & BaudRate & "," & DataBits & "," & StopBits & "," & Parity & "," & BlockCheck & ",T" & ModemNo & ",O,N,UHR,24,C,2,1,0,0,0,0,1,5,0,0,0,0")
+            PrintLine(1, "D 2,S," & COMPort & "," & BaudRate & "," & DataBits & "," & StopBits.ToString(Globalization.CultureInfo.InvariantCulture) & "," & Parity & "," & BlockCheck & ",T" & ModemNo & ",O,N,UHR,24,C,2,1,0,0,0,0,1,5,0,0,0,0")
             FileClose(1)
         Catch ex As Exception
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)

@@ -7,15 +7,14 @@ Friend Class GenerateSwcVor_LIB
 
     ''' <summary>
     ''' Returns 0 on success and 1 when deleting the old file or writing the new one fails. When the
-    ''' directory check yields Nothing, nothing is written and 0 is still returned, the same code as
-    ''' success.
+    ''' directory check yields Nothing, nothing is written and 1 is returned.
     ''' </summary>
     Friend Shared Function GenerateSwcVor_FUNC(ByVal WorkingDirectory As String) As Integer
 
         ' In Visual Basic, comparing a String with = Nothing is also true for an empty string. So
         ' both a Nothing and an empty result from the check end the call here.
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then
-            Return (0)
+            Return (1)
         End If
 
         ' The argument is replaced by the checked form because every path below is built by
@@ -37,7 +36,8 @@ Friend Class GenerateSwcVor_LIB
 
         Try
             ' File number 1 is fixed rather than taken from FreeFile. If that number is already
-            ' open in this program, FileOpen throws, and the outer Catch reports it and returns 1.
+            ' open in this program, FileOpen throws, and the outer Catch closes it, reports it and
+            ' returns 1.
             FileOpen(1, WorkingDirectory & "Swc_VOR.dat", OpenMode.Append, OpenAccess.ReadWrite, OpenShare.Shared)
 
             PrintLine(1, "/*   *** SWC_VOR.dat ***")
@@ -301,7 +301,7 @@ Friend Class GenerateSwcVor_LIB
             PrintLine(1, "S H PLUMX   [U PLUM] [HX PLUM]       /* PLU-Umsatz")
             PrintLine(1, "S H TRAIX   [U TRAI] [HX TRAI]       /* Trainings-Umsatz")
             PrintLine(1, "S H WGUMX   [U WGUM] [HX WGUM]       /* WG-Umsatz")
-            PrintLine(1, "S H ZEST    [U ZEST] [HX ZEST]       /* Zeiterfassung rev. 3.55")
+            PrintLine(1, "S H ZESTX   [U ZEST] [HX ZEST]       /* Zeiterfassung rev. 3.55")
             PrintLine(1, "/*")
 
             ' The file is closed before the error file is touched. The return below leaves no file
@@ -323,8 +323,10 @@ Friend Class GenerateSwcVor_LIB
             Return (0)
 
         Catch ex As Exception
-            ' Any failure while opening or writing ends here. Lines already written stay in
-            ' Swc_VOR.dat, and the next call deletes that file before writing again.
+            ' Any failure while opening or writing ends here. File number 1 is closed, so that the
+            ' error file (which uses it too) and later calls can open it. Lines already written
+            ' stay in Swc_VOR.dat, and the next call deletes that file before writing again.
+            FileClose(1)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
             Return (1)
         End Try

@@ -7,8 +7,7 @@ Friend Class GetSales_LIB
 
     Friend Shared SalesDatasBlockIndex_MVAR As Integer
     ''' <summary>
-    ''' This is captured once, when the class is first used, not on each call. Every run restores
-    ''' this directory.
+    ''' This is captured again at the start of each call. Every run restores this directory.
     ''' </summary>
     Friend Shared CurrentDirectory_MVAR As String = CurDir()
     Friend Shared SxCOMProcess_MVAR As Process
@@ -19,21 +18,21 @@ Friend Class GetSales_LIB
 #Region "Serial"
 
     ''' <summary>
-    ''' Returns 1 when a step fails, with its message in the error file. Returns 0 after Swc_Bat has
-    ''' run, and also when the directory check returns Nothing.
+    ''' Returns 1 when a step fails, with its message in the error file, and also when the directory
+    ''' check returns Nothing. Returns 0 after Swc_Bat has run successfully.
     ''' </summary>
     Friend Shared Function Serial_FUNC(WorkingDirectory As String, COMPort As Integer, BaudRate As Integer, DataBits As Integer, StopBits As String, Parity As String, BlockCheck As Integer, SalesID As String, DeleteSales As Boolean) As Integer
 
-        If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 0
+        If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 1
         WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
+        CurrentDirectory_MVAR = CurDir()
 
         Dim ConvertedStopBits As Single
         Dim ConvertedParity As Char
 
         Try
-            ' Parsing uses the current culture's decimal separator, so "1.5" can fail where that
-            ' separator is a comma.
-            ConvertedStopBits = Convert.ToSingle(StopBits)
+            ' Parsed with the invariant culture, so "1.5" reads the same on every machine.
+            ConvertedStopBits = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on StopBits Parameter")
             Return 1
@@ -57,7 +56,7 @@ Friend Class GetSales_LIB
 
         SalesData_MVAR = Utilities_LIB.ConvertSalesIdToSalesData_FUNC(WorkingDirectory, SalesID)
 
-        If GetSxParameters_LIB.Serial_FUNC(WorkingDirectory, COMPort, BaudRate, DataBits, CSng(StopBits), Parity, BlockCheck, SalesData_MVAR) = 1 Then Return 1
+        If GetSxParameters_LIB.Serial_FUNC(WorkingDirectory, COMPort, BaudRate, DataBits, ConvertedStopBits, Parity, BlockCheck, SalesData_MVAR) = 1 Then Return 1
 
         ' This must run after the parameters are fetched, because the loop below lists only codes
         ' whose "_P" file exists.
@@ -95,6 +94,9 @@ Friend Class GetSales_LIB
             SxCOMProcess_MVAR = Process.Start("Swc_Bat.exe", "Swc_ANW.anw")
             SxCOMProcess_MVAR.WaitForExit()
             Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
+            ' Swc_Bat ends with a nonzero exit code when it fails, for example when no scale
+            ' answers; the error file then keeps the reason.
+            If SxCOMProcess_MVAR.ExitCode <> 0 Then Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing Swc_Bat.exe") : Return 1
 
             Utilities_LIB.CleanUpAll_FUNC(WorkingDirectory)
 
@@ -108,12 +110,14 @@ Friend Class GetSales_LIB
                 End Try
             End If
 
-            ' Success does not depend on Swc_Bat's exit code.
             Return 0
 
         Catch ex As Exception
+            Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
             Return 1
+        Finally
+            SxCOMProcess_MVAR?.Close()
         End Try
 
     End Function
@@ -127,8 +131,9 @@ Friend Class GetSales_LIB
     ''' </summary>
     Friend Shared Function Ethernet_FUNC(WorkingDirectory As String, IPAddress As String, PortNo As Integer, SalesID As String, DeleteSales As Boolean) As Integer
 
-        If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 0
+        If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 1
         WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
+        CurrentDirectory_MVAR = CurDir()
 
         If Utilities_LIB.VerifyEthernetParameters_FUNC(WorkingDirectory, IPAddress, PortNo) = 1 Then Return 1
 
@@ -170,6 +175,9 @@ Friend Class GetSales_LIB
             SxCOMProcess_MVAR = Process.Start("Swc_Bat.exe", "Swc_ANW.anw")
             SxCOMProcess_MVAR.WaitForExit()
             Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
+            ' Swc_Bat ends with a nonzero exit code when it fails, for example when no scale
+            ' answers; the error file then keeps the reason.
+            If SxCOMProcess_MVAR.ExitCode <> 0 Then Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing Swc_Bat.exe") : Return 1
 
             Utilities_LIB.CleanUpAll_FUNC(WorkingDirectory)
 
@@ -184,8 +192,11 @@ Friend Class GetSales_LIB
             Return 0
 
         Catch ex As Exception
+            Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
             Return 1
+        Finally
+            SxCOMProcess_MVAR?.Close()
         End Try
 
     End Function
@@ -199,14 +210,15 @@ Friend Class GetSales_LIB
     ''' </summary>
     Friend Shared Function Modem_FUNC(WorkingDirectory As String, COMPort As Integer, BaudRate As Integer, DataBits As Integer, StopBits As String, Parity As String, BlockCheck As Integer, ModemNo As Integer, SalesID As String, DeleteSales As Boolean) As Integer
 
-        If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 0
+        If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return 1
         WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
+        CurrentDirectory_MVAR = CurDir()
 
         Dim ConvertedStopBits As Single
         Dim ConvertedParity As Char
 
         Try
-            ConvertedStopBits = Convert.ToSingle(StopBits)
+            ConvertedStopBits = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on StopBits Parameter")
             Return 1
@@ -260,6 +272,9 @@ Friend Class GetSales_LIB
             SxCOMProcess_MVAR = Process.Start("Swc_Bat.exe", "Swc_ANW.anw")
             SxCOMProcess_MVAR.WaitForExit()
             Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
+            ' Swc_Bat ends with a nonzero exit code when it fails, for example when no scale
+            ' answers; the error file then keeps the reason.
+            If SxCOMProcess_MVAR.ExitCode <> 0 Then Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing Swc_Bat.exe") : Return 1
 
             Utilities_LIB.CleanUpAll_FUNC(WorkingDirectory)
 
@@ -274,8 +289,11 @@ Friend Class GetSales_LIB
             Return 0
 
         Catch ex As Exception
+            Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
             Return 1
+        Finally
+            SxCOMProcess_MVAR?.Close()
         End Try
 
     End Function

@@ -7,8 +7,8 @@ Class GetSxParameters_LIB
     '#########################################################################################
     Friend Shared SxParametersBlockIndex_MVAR As Integer
     ''' <summary>
-    ''' This is read once, when the class's shared fields are first set up. After every run the
-    ''' process directory goes back to this value, not to whatever it was when the call began.
+    ''' This is read again at the start of each call. After every run the process directory goes
+    ''' back to this value, the one that was current when the call began.
     ''' </summary>
     Friend Shared CurrentDirectory_MVAR As String = CurDir()
     Friend Shared SxCOMProcess_MVAR As System.Diagnostics.Process
@@ -23,14 +23,15 @@ Class GetSxParameters_LIB
         Dim TmpStopBits As Single
         Dim TmpParity As Char
 
-        ' If the folder does not verify, the function returns 0 and does nothing else.
+        ' If the folder does not verify, the function returns 1 and does nothing else.
         ' Otherwise the verified form replaces the argument. File names are appended to it
         ' directly, so it must end with a path separator.
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then
-            Serial_FUNC = 0
+            Serial_FUNC = 1
             Exit Function
         Else
             WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
+            CurrentDirectory_MVAR = CurDir()
         End If
         Try
             TmpStopBits = Convert.ToSingle(StopBits)
@@ -104,6 +105,9 @@ Class GetSxParameters_LIB
             ' This blocks with no timeout until the external tool exits.
             SxCOMProcess_MVAR.WaitForExit()
             Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
+            ' Swc_Bat ends with a nonzero exit code when it fails, for example when no scale
+            ' answers or a block is missing; the error file then keeps the reason.
+            If SxCOMProcess_MVAR.ExitCode <> 0 Then Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing Swc_Bat.exe") : Return 1
             ' Cleanup runs only after the directory has been restored and the tool has exited.
             Utilities_LIB.CleanUpSystem_FUNC(WorkingDirectory)
             ' After the tool returns, any SxCOM_LIB.err in the folder is removed. If removing
@@ -117,20 +121,24 @@ Class GetSxParameters_LIB
             End If
             Serial_FUNC = 0
         Catch ex2 As Exception
+            Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex2.Message.ToString())
             Serial_FUNC = 1
+        Finally
+            SxCOMProcess_MVAR?.Close()
         End Try
     End Function
     '#########################################################################################
     ' Ethernet
     '#########################################################################################
     Friend Shared Function Ethernet_FUNC(ByVal WorkingDirectory As String, ByVal IPAddress As String, ByVal PortNo As Integer, ByVal SxParameters As String) As Integer
-        ' Same rule as the serial path: an unverified folder returns 0.
+        ' Same rule as the serial path: an unverified folder returns 1.
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then
-            Ethernet_FUNC = 0
+            Ethernet_FUNC = 1
             Exit Function
         Else
             WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
+            CurrentDirectory_MVAR = CurDir()
         End If
         ' IP address and port are checked before the names or any files.
         If Utilities_LIB.VerifyEthernetParameters_FUNC(WorkingDirectory, IPAddress, PortNo) = 1 Then
@@ -177,6 +185,9 @@ Class GetSxParameters_LIB
             SxCOMProcess_MVAR = System.Diagnostics.Process.Start("Swc_Bat.exe", "Swc_ANW.anw")
             SxCOMProcess_MVAR.WaitForExit()
             Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
+            ' Swc_Bat ends with a nonzero exit code when it fails, for example when no scale
+            ' answers or a block is missing; the error file then keeps the reason.
+            If SxCOMProcess_MVAR.ExitCode <> 0 Then Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing Swc_Bat.exe") : Return 1
             Utilities_LIB.CleanUpSystem_FUNC(WorkingDirectory)
             If System.IO.File.Exists(WorkingDirectory & "SxCOM_LIB.err") = True Then
                 Try
@@ -187,8 +198,11 @@ Class GetSxParameters_LIB
             End If
             Ethernet_FUNC = 0
         Catch ex4 As Exception
+            Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex4.Message.ToString())
             Ethernet_FUNC = 1
+        Finally
+            SxCOMProcess_MVAR?.Close()
         End Try
     End Function
     '#########################################################################################
@@ -200,16 +214,16 @@ Class GetSxParameters_LIB
         Dim TmpStopBits As Single
 
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then
-            Modem_FUNC = 0
+            Modem_FUNC = 1
             Exit Function
         Else
             WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
+            CurrentDirectory_MVAR = CurDir()
         End If
         Try
-            ' Convert.ToSingle(String) follows the current culture. For example, "1.5" parses
-            ' as 1.5 where "." is the decimal separator, and text that does not parse writes
-            ' an error file and returns 1.
-            TmpStopBits = Convert.ToSingle(StopBits)
+            ' Parsed with the invariant culture, so "1.5" parses as 1.5 on every machine, and
+            ' text that does not parse writes an error file and returns 1.
+            TmpStopBits = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on StopBits Parameter")
             Modem_FUNC = 1
@@ -271,6 +285,9 @@ Class GetSxParameters_LIB
             SxCOMProcess_MVAR = System.Diagnostics.Process.Start("Swc_Bat.exe", "Swc_ANW.anw")
             SxCOMProcess_MVAR.WaitForExit()
             Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
+            ' Swc_Bat ends with a nonzero exit code when it fails, for example when no scale
+            ' answers or a block is missing; the error file then keeps the reason.
+            If SxCOMProcess_MVAR.ExitCode <> 0 Then Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing Swc_Bat.exe") : Return 1
             Utilities_LIB.CleanUpSystem_FUNC(WorkingDirectory)
             If System.IO.File.Exists(WorkingDirectory & "SxCOM_LIB.err") = True Then
                 Try
@@ -281,8 +298,11 @@ Class GetSxParameters_LIB
             End If
             Modem_FUNC = 0
         Catch ex6 As Exception
+            Directory.SetCurrentDirectory(CurrentDirectory_MVAR)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, ex6.Message.ToString())
             Modem_FUNC = 1
+        Finally
+            SxCOMProcess_MVAR?.Close()
         End Try
     End Function
     '#########################################################################################

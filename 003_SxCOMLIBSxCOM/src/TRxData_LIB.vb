@@ -40,10 +40,10 @@ Friend Class TRxData_LIB
         'Check StopBits
         Dim cwStopBits As Single
         Try
-            ' Convert.ToSingle follows the current culture, so a value like "1.5" may need a comma
-            ' on some systems. A null string gives 0 rather than an error, so range checks are
-            ' left to VerifySerialParameters_FUNC.
-            cwStopBits = Convert.ToSingle(StopBits)
+            ' Parsed with the invariant culture, so "1.5" reads the same on every system. A null
+            ' string gives 0 rather than an error, so range checks are left to
+            ' VerifySerialParameters_FUNC.
+            cwStopBits = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on Stopbits Parameter")
             Return 1
@@ -100,18 +100,21 @@ Friend Class TRxData_LIB
             ' Blocks until the tool exits, with no timeout. The exit code is not read; only the
             ' error log decides the result.
             p.WaitForExit()
+            p.Close()
             ' CurDir() is the working folder here, so this is the same swc_err.log that was
             ' deleted before the run.
             If System.IO.File.Exists(Utilities_LIB.CheckSlash_FUNC(CurDir()) & "swc_err.log") Then
+                System.IO.Directory.SetCurrentDirectory(sCurDir)
                 Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
                 Return 1
             End If
         Catch
+            System.IO.Directory.SetCurrentDirectory(sCurDir)
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
             Return 1
         End Try
-        ' The delete below uses the full working-folder path, so it does not depend on which
-        ' directory is current.
+        ' Every path out of the run restores the current directory. The delete below uses the
+        ' full working-folder path, so it does not depend on which directory is current.
         System.IO.Directory.SetCurrentDirectory(sCurDir)
         'Delete swc_vor.dat
         Try
@@ -186,14 +189,17 @@ Friend Class TRxData_LIB
             Dim p As Process
             p = Process.Start("swc_bat.exe", "swc_anw.anw")
             p.WaitForExit()
+            p.Close()
 
             ' Same rule as Serial_FUNC: only the presence of swc_err.log in the working folder
             ' marks the run as failed.
             If System.IO.File.Exists(Utilities_LIB.CheckSlash_FUNC(CurDir()) & "swc_err.log") Then
+                System.IO.Directory.SetCurrentDirectory(sCurDir)
                 Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
                 Return 1
             End If
         Catch
+            System.IO.Directory.SetCurrentDirectory(sCurDir)
             MsgBox("Execution Failed!")
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
             Return 1
@@ -248,7 +254,7 @@ Friend Class TRxData_LIB
 
         Dim cwStopBits As Single
         Try
-            cwStopBits = Convert.ToSingle(StopBits)
+            cwStopBits = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on StopBits Parameter")
             Return 1
@@ -288,12 +294,15 @@ Friend Class TRxData_LIB
             Dim p As Process
             p = Process.Start("swc_bat.exe", "swc_anw.anw")
             p.WaitForExit()
+            p.Close()
 
             If System.IO.File.Exists(Utilities_LIB.CheckSlash_FUNC(CurDir()) & "swc_err.log") Then
+                System.IO.Directory.SetCurrentDirectory(sCurDir)
                 Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
                 Return 1
             End If
         Catch
+            System.IO.Directory.SetCurrentDirectory(sCurDir)
             MsgBox("Execution Failed!")
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
             Return 1
@@ -370,13 +379,16 @@ Friend Class TRxData_LIB
             Dim p As Process
             p = Process.Start("swc_bat.exe", "swc_anw.anw")
             p.WaitForExit()
+            p.Close()
 
             ' Same rule as Serial_FUNC: only the presence of swc_err.log decides the result.
             If System.IO.File.Exists(Utilities_LIB.CheckSlash_FUNC(CurDir()) & "swc_err.log") Then
+                System.IO.Directory.SetCurrentDirectory(sCurDir)
                 Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
                 Return 1
             End If
         Catch
+            System.IO.Directory.SetCurrentDirectory(sCurDir)
             MsgBox("Execution Failed!")
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error Executing swc_bat.exe")
             Return 1

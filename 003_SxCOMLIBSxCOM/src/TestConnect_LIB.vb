@@ -9,7 +9,7 @@ Class TestConnect_LIB
     Private Shared Process_MVAR As Process
     Private Shared Returnvalue_MVAR As String = Nothing
     ''' <summary>
-    ''' Captured once, at class initialisation.
+    ''' Captured again at the start of each call, and restored after each tool run.
     ''' </summary>
     Private Shared CurDirectory_MVAR As String = CurDir()
     Private Shared InterpretedWare_MVAR As String = Nothing
@@ -34,6 +34,7 @@ Class TestConnect_LIB
         indicator_MVAR = 1
         OnlineDevices_MVAR = "0"
         OfflineDevices_MVAR = "0"
+        CurDirectory_MVAR = CurDir()
 
         ' The value returned by the check is reused below, and file names are appended to it by
         ' plain concatenation.
@@ -43,9 +44,9 @@ Class TestConnect_LIB
         Dim ParityChar As Char
         Dim StopBitsSingle As Single
         Try
-            ' Convert.ToSingle parses with the current culture, so "1.5" needs that culture's
-            ' decimal separator.
-            StopBitsSingle = Convert.ToSingle(StopBits)
+            ' Parsed with the invariant culture, so the documented "1.5" reads the same on every
+            ' machine.
+            StopBitsSingle = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on StopBits Parameter")
             ' Endfunc returns 1, which reaches the caller as the string "1". This separates a
@@ -85,8 +86,8 @@ Class TestConnect_LIB
         Process_MVAR = Process.Start("Swc_bat.exe", "SWC_ANW.anw")
         ' Blocks with no timeout until the tool exits.
         Process_MVAR.WaitForExit()
-        ' Restores the directory captured when the class was first used, not the one that was
-        ' current at this call.
+        Process_MVAR.Close()
+        ' Restores the directory that was current when this call began.
         Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
         ' When no WARE file is produced, the call still writes the status file and returns
@@ -102,6 +103,7 @@ Class TestConnect_LIB
             Directory.SetCurrentDirectory(WorkingDirectory)
             Process_MVAR = Process.Start("sxascii.exe", "/in1WARE /out1WARE.txt WARE.IF")
             Process_MVAR.WaitForExit()
+            Process_MVAR.Close()
             Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
 
@@ -164,6 +166,7 @@ Endfunc:
         indicator_MVAR = 1
         OnlineDevices_MVAR = "0"
         OfflineDevices_MVAR = "0"
+        CurDirectory_MVAR = CurDir()
 
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return Nothing
         WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
@@ -183,6 +186,7 @@ Endfunc:
         Directory.SetCurrentDirectory(WorkingDirectory)
         Process_MVAR = Process.Start("Swc_bat.exe", "SWC_ANW.anw")
         Process_MVAR.WaitForExit()
+        Process_MVAR.Close()
         Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
         If File.Exists(WorkingDirectory + "WARE") = False Then
@@ -194,6 +198,7 @@ Endfunc:
             Directory.SetCurrentDirectory(WorkingDirectory)
             Process_MVAR = Process.Start("sxascii.exe", "/in1WARE /out1WARE.txt WARE.IF")
             Process_MVAR.WaitForExit()
+            Process_MVAR.Close()
             Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
             If File.Exists(WorkingDirectory + "WARE.txt") = False Then
@@ -245,6 +250,7 @@ Endfunc:
         indicator_MVAR = 1
         OnlineDevices_MVAR = "0"
         OfflineDevices_MVAR = "0"
+        CurDirectory_MVAR = CurDir()
 
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return Nothing
         WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
@@ -252,7 +258,7 @@ Endfunc:
         Dim StopBitsSingle As Single
         Dim ParityChar As Char
         Try
-            StopBitsSingle = Convert.ToSingle(StopBits)
+            StopBitsSingle = Convert.ToSingle(StopBits, Globalization.CultureInfo.InvariantCulture)
         Catch
             Utilities_LIB.GenerateErrorFile_FUNC(WorkingDirectory, "Error on StopBits Parameter")
             ' Same as Serial_FUNC: a conversion failure returns "1" rather than Nothing.
@@ -278,6 +284,7 @@ Endfunc:
         Directory.SetCurrentDirectory(WorkingDirectory)
         Process_MVAR = Process.Start("Swc_bat.exe", "SWC_ANW.anw")
         Process_MVAR.WaitForExit()
+        Process_MVAR.Close()
         Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
         If File.Exists(WorkingDirectory + "WARE") = False Then
@@ -289,6 +296,7 @@ Endfunc:
             Directory.SetCurrentDirectory(WorkingDirectory)
             Process_MVAR = Process.Start("sxascii.exe", "/in1WARE /out1WARE.txt WARE.IF")
             Process_MVAR.WaitForExit()
+            Process_MVAR.Close()
             Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
             If File.Exists(WorkingDirectory + "WARE.txt") = False Then
@@ -339,6 +347,7 @@ Endfunc:
         indicator_MVAR = 1
         OnlineDevices_MVAR = "0"
         OfflineDevices_MVAR = "0"
+        CurDirectory_MVAR = CurDir()
 
         If Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then Return Nothing
         WorkingDirectory = Utilities_LIB.VerifyWorkingDirectory_FUNC(WorkingDirectory)
@@ -357,6 +366,7 @@ Endfunc:
         Directory.SetCurrentDirectory(WorkingDirectory)
         Process_MVAR = Process.Start("Swc_bat.exe", "SWC_ANW.anw")
         Process_MVAR.WaitForExit()
+        Process_MVAR.Close()
         Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
         If File.Exists(WorkingDirectory + "WARE") = False Then
@@ -368,6 +378,7 @@ Endfunc:
             Directory.SetCurrentDirectory(WorkingDirectory)
             Process_MVAR = Process.Start("sxascii.exe", "/in1WARE /out1WARE.txt WARE.IF")
             Process_MVAR.WaitForExit()
+            Process_MVAR.Close()
             Directory.SetCurrentDirectory(CurDirectory_MVAR)
 
             If File.Exists(WorkingDirectory + "WARE.txt") = False Then

@@ -466,8 +466,9 @@ Skip:
         PeriodLoc_2 = InStr(PeriodLoc_1 + 1, IPAddress, ".", CompareMethod.Text)
         PeriodLoc_3 = InStr(PeriodLoc_2 + 1, IPAddress, ".", CompareMethod.Text)
 
-        ' A fourth dot is rejected.
-        If InStr(PeriodLoc_3 + 1, IPAddress, ".", CompareMethod.Text) <> 0 Then
+        ' Fewer than three dots or a fourth dot is rejected. With one dot or none PeriodLoc_2 is 0;
+        ' with two, the search for PeriodLoc_3 starts over and the fourth-dot search finds a dot.
+        If PeriodLoc_2 = 0 Or InStr(PeriodLoc_3 + 1, IPAddress, ".", CompareMethod.Text) <> 0 Then
             GenerateErrorFile_FUNC(WorkingDirectory, "Invalid IP Address.")
             Return 1
         End If
@@ -608,7 +609,8 @@ Skip:
         PeriodLoc_2 = InStr(PeriodLoc_1 + 1, IPAddress, ".", CompareMethod.Text)
         PeriodLoc_3 = InStr(PeriodLoc_2 + 1, IPAddress, ".", CompareMethod.Text)
 
-        If InStr(PeriodLoc_3 + 1, IPAddress, ".", CompareMethod.Text) <> 0 Then
+        ' Fewer than three dots or a fourth dot is rejected, as in VerifyEthernetParameters_FUNC.
+        If PeriodLoc_2 = 0 Or InStr(PeriodLoc_3 + 1, IPAddress, ".", CompareMethod.Text) <> 0 Then
             GenerateErrorFile_FUNC(WorkingDirectory, "Invalid IP Address.")
             Return 1
         End If
@@ -664,7 +666,7 @@ Skip:
 
         ' Check working directory
         If VerifyWorkingDirectory_FUNC(WorkingDirectory) = Nothing Then
-            Return 1
+            Return Nothing
         End If
         WorkingDirectory = VerifyWorkingDirectory_FUNC(WorkingDirectory)
 

@@ -58,6 +58,9 @@ Public Class SxCOMTests
 
         Assert.Null(Scales.Ethernet(WorkingDirectory, "127.0.0.256", 3001))
         Assert.EndsWith("| Invalid IP Address.", File.ReadAllText(WorkingFile("SxCOM_LIB.err")).TrimEnd())
+        Assert.Null(Scales.Ethernet(WorkingDirectory, "1234", 3001))
+        Assert.Null(Scales.FTP(WorkingDirectory, "127.1", 3001, "user", "secret"))
+        Assert.EndsWith("| Invalid IP Address.", File.ReadAllText(WorkingFile("SxCOM_LIB.err")).TrimEnd())
 
         Assert.Null(Scales.Serial(WorkingDirectory, 0, 9600, 8, "1", "N", 0))
         Assert.EndsWith("| Invalid COM Port.", File.ReadAllText(WorkingFile("SxCOM_LIB.err")).TrimEnd())
@@ -83,13 +86,23 @@ Public Class SxCOMTests
     <Fact>
     Public Sub TransferFailures()
         File.WriteAllText(WorkingFile("PLST"), "new")
+        Dim Current As String = Directory.GetCurrentDirectory()
 
         Assert.Equal(1, New TRxData().Ethernet(WorkingDirectory, "127.0.0.1", 3001, "S PLST"))
         Assert.EndsWith("| Error Executing swc_bat.exe", File.ReadAllText(WorkingFile("SxCOM_LIB.err")).TrimEnd())
+        Assert.Equal(Current, Directory.GetCurrentDirectory())
 
         OnScales("XYZ_P", "")
         Assert.Equal(1, New GetSxParameters().Ethernet(WorkingDirectory, "127.0.0.1", 3001, "xyz;abc"))
         Assert.False(File.Exists(WorkingFile("XYZ_P")))
+        Assert.Equal(1, New GetSxParameters().Ethernet(WorkingDirectory, "127.0.0.8", 3001, "plst"))
+        Assert.Equal(1, New GetSxParameters().Ethernet("", "127.0.0.1", 3001, "plst"))
+
+        ' The sales parameters are on the scale, the sales register is not.
+        OnScales("PLUM_P", "plu sales parameters")
+        Assert.Equal(1, New GetSales().Ethernet(WorkingDirectory, "127.0.0.1", 3001, "1", False))
+        Assert.EndsWith("| Error Executing Swc_Bat.exe", File.ReadAllText(WorkingFile("SxCOM_LIB.err")).TrimEnd())
+        Assert.Equal(1, New GetSales().Ethernet("", "127.0.0.1", 3001, "1", False))
     End Sub
 
     <Fact>
@@ -147,22 +160,42 @@ Public Class SxCOMTests
     <Fact>
     Public Sub ConvertDataConvertsThroughTheWorkingFolder()
         Dim Other As String = Directory.CreateDirectory(WorkingFile("other")).FullName
-        File.WriteAllText(Path.Combine(Other, "in.txt"), "data")
-        File.WriteAllText(Path.Combine(Other, "formula.if"), "$CODE")
+        File.WriteAllText(Path.Combine(Other, "in data.txt"), "data")
+        File.WriteAllText(Path.Combine(Other, "formula file.if"), "$CODE")
 
-        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, Path.Combine(Other, "in.txt"), Path.Combine(Other, "out", "out.txt"), Path.Combine(Other, "formula.if")))
+        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, Path.Combine(Other, "in data.txt"), Path.Combine(Other, "out", "out.txt"), Path.Combine(Other, "formula file.if")))
 
         Assert.Equal("data", File.ReadAllText(Path.Combine(Other, "out", "out.txt")))
-        Assert.False(File.Exists(WorkingFile("in.txt")))
-        Assert.False(File.Exists(WorkingFile("formula.if")))
+        Assert.False(File.Exists(WorkingFile("in data.txt")))
+        Assert.False(File.Exists(WorkingFile("formula file.if")))
         Assert.False(File.Exists(WorkingFile("out.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub ConvertDataReplacesAnEarlierOutput()
+        Dim Current As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(Directory.CreateDirectory(WorkingFile("other")).FullName)
+        File.WriteAllText("in.txt", "data")
+        File.WriteAllText("formula.if", "$CODE")
+        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, "in.txt", Path.Combine("out", "result"), "formula.if"))
+
+        ' A log left by a failed run, then the same names, relative to the current directory.
+        File.WriteAllText(WorkingFile("swc_err.log"), "earlier failure")
+        File.WriteAllText("in.txt", "new data")
+        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, "in.txt", Path.Combine("out", "result"), "formula.if"))
+
+        Assert.Equal("new data", File.ReadAllText(Path.Combine("out", "result")))
+        Directory.SetCurrentDirectory(Current)
     End Sub
 
     <Fact>
     Public Sub GenerateSwcVorWritesTheControlFile()
         Assert.Equal(0, New GenerateSwcVor().Generate(WorkingDirectory))
 
-        Assert.Equal("/*   *** SWC_VOR.dat ***", File.ReadAllLines(WorkingFile("Swc_VOR.dat"))(0))
+        Dim Lines As String() = File.ReadAllLines(WorkingFile("Swc_VOR.dat"))
+        Assert.Equal("/*   *** SWC_VOR.dat ***", Lines(0))
+        Assert.Contains("S H ZESTX   [U ZEST] [HX ZEST]       /* Zeiterfassung rev. 3.55", Lines)
+        Assert.Equal(1, New GenerateSwcVor().Generate(""))
     End Sub
 
 End Class
