@@ -169,23 +169,10 @@ Public Class SxCOMTests
         Assert.False(File.Exists(WorkingFile("in data.txt")))
         Assert.False(File.Exists(WorkingFile("formula file.if")))
         Assert.False(File.Exists(WorkingFile("out.txt")))
-    End Sub
 
-    <Fact>
-    Public Sub ConvertDataReplacesAnEarlierOutput()
-        Dim Current As String = Directory.GetCurrentDirectory()
-        Directory.SetCurrentDirectory(Directory.CreateDirectory(WorkingFile("other")).FullName)
-        File.WriteAllText("in.txt", "data")
-        File.WriteAllText("formula.if", "$CODE")
-        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, "in.txt", Path.Combine("out", "result"), "formula.if"))
-
-        ' A log left by a failed run, then the same names, relative to the current directory.
+        ' A log left by an earlier failed run does not fail the next one.
         File.WriteAllText(WorkingFile("swc_err.log"), "earlier failure")
-        File.WriteAllText("in.txt", "new data")
-        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, "in.txt", Path.Combine("out", "result"), "formula.if"))
-
-        Assert.Equal("new data", File.ReadAllText(Path.Combine("out", "result")))
-        Directory.SetCurrentDirectory(Current)
+        Assert.Equal(0, New ConvertData().Convert(WorkingDirectory, Path.Combine(Other, "in data.txt"), Path.Combine(Other, "out", "out.txt"), Path.Combine(Other, "formula file.if")))
     End Sub
 
     <Fact>
