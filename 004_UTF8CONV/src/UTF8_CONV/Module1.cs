@@ -12,48 +12,48 @@ namespace UTF8_CONV
 		[STAThread]
 		public static void Main()
 		{
-			string text = Interaction.Command();
-			string text3 = null;
-			string text4 = string.Empty;
-			string text5 = string.Empty;
-			int num3 = 1;
+			string commandLine = Interaction.Command();
+			string outputFolder = null;
+			string inputFile = string.Empty;
+			string outputFile = string.Empty;
+			int argumentNumber = 1;
 			bool syntaxError = false;
 			// CompareString treats null and "" as equal, so an empty command line or "/?" skips
 			// straight to the usage text.
-			if (Operators.CompareString(text, null, false) != 0 & Operators.CompareString(text, "/?", false) != 0)
+			if (Operators.CompareString(commandLine, null, false) != 0 & Operators.CompareString(commandLine, "/?", false) != 0)
 			{
 				// The trailing " /" closes the last argument, so the inner scan always finds a
 				// terminating slash and never runs past the end.
-				text += " /";
-				int num4 = 1;
-				while (num4 < Strings.Len(text))
+				commandLine += " /";
+				int position = 1;
+				while (position < Strings.Len(commandLine))
 				{
-					if (Operators.CompareString(Strings.Mid(text, num4, 1), "/", false) == 0)
+					if (Operators.CompareString(Strings.Mid(commandLine, position, 1), "/", false) == 0)
 					{
-						num4++;
-						while (Operators.CompareString(Strings.Mid(text, num4, 1), "/", false) != 0)
+						position++;
+						while (Operators.CompareString(Strings.Mid(commandLine, position, 1), "/", false) != 0)
 						{
-							if (num3 == 1)
+							if (argumentNumber == 1)
 							{
-								text4 += Strings.Mid(text, num4, 1);
-								num4++;
+								inputFile += Strings.Mid(commandLine, position, 1);
+								position++;
 							}
 							else
 							{
-								if (num3 == 2)
+								if (argumentNumber == 2)
 								{
-									text5 += Strings.Mid(text, num4, 1);
-									num4++;
+									outputFile += Strings.Mid(commandLine, position, 1);
+									position++;
 								}
 								else
 								{
-									num4++;
+									position++;
 								}
 							}
 						}
 						// Argument 1 is the input name, argument 2 the output name; later
 						// arguments are scanned but discarded.
-						num3++;
+						argumentNumber++;
 					}
 					else
 					{
@@ -68,62 +68,55 @@ namespace UTF8_CONV
 				}
 				if (!syntaxError)
 				{
-					text4 = Strings.Trim(text4);
-					text5 = Strings.Trim(text5);
-					if (Operators.CompareString(text5, text4, false) == 0)
+					inputFile = Strings.Trim(inputFile);
+					outputFile = Strings.Trim(outputFile);
+					if (Operators.CompareString(outputFile, inputFile, false) == 0)
 					{
 						Console.WriteLine("");
 						Console.WriteLine("Your output file must not have name same as the input file...");
 					}
-					else if (Operators.CompareString(text4, null, false) != 0 & Operators.CompareString(text5, null, false) != 0)
+					else if (Operators.CompareString(inputFile, null, false) != 0 & Operators.CompareString(outputFile, null, false) != 0)
 					{
-						if (!File.Exists(FileSystem.CurDir() + "\\" + text4))
+						if (!File.Exists(FileSystem.CurDir() + "\\" + inputFile))
 						{
 							Console.WriteLine("Text file not found");
 							Environment.Exit(1);
 							ProjectData.EndApp();
 						}
-						string text6 = null;
-						text3 = null;
 						// InStrRev gives 0 when the output name has no backslash, so the folder
 						// part becomes empty and no directory is created.
-						text6 = Conversions.ToString(Strings.InStrRev(text5, "\\", -1, CompareMethod.Binary));
-						text3 = Strings.Left(text5, Conversions.ToInteger(text6));
-						if (Operators.CompareString(text3, null, false) != 0 && !Directory.Exists(FileSystem.CurDir() + "\\" + text3))
+						outputFolder = Strings.Left(outputFile, Strings.InStrRev(outputFile, "\\", -1, CompareMethod.Binary));
+						if (Operators.CompareString(outputFolder, null, false) != 0 && !Directory.Exists(FileSystem.CurDir() + "\\" + outputFolder))
 						{
 							try
 							{
-								Directory.CreateDirectory(FileSystem.CurDir() + "\\" + text3);
+								Directory.CreateDirectory(FileSystem.CurDir() + "\\" + outputFolder);
 							}
 							catch (Exception ex)
 							{
-								ProjectData.SetProjectError(ex);
-								Exception ex2 = ex;
-								Console.WriteLine(ex2.Message.ToString());
-								ProjectData.ClearProjectError();
+								Console.WriteLine(ex.Message);
 								Environment.Exit(1);
 							}
 						}
-						string text7 = null;
-						StreamReader streamReader = new StreamReader(FileSystem.CurDir() + "\\" + text4, Encoding.Default);
-						text7 = streamReader.ReadToEnd();
+						StreamReader streamReader = new StreamReader(FileSystem.CurDir() + "\\" + inputFile, Encoding.Default);
+						string content = streamReader.ReadToEnd();
 						streamReader.Close();
 						// The text is routed through a new temporary file, so no file of the user's
 						// is overwritten or deleted.
 						string dummy = Path.GetTempFileName();
 						StreamWriter streamWriter = new StreamWriter(dummy, false, Encoding.UTF8);
-						streamWriter.WriteLine(text7);
+						streamWriter.WriteLine(content);
 						streamWriter.Close();
 						// Passing true lets the BOM written by Encoding.UTF8 pick the decoding on
 						// the read-back.
 						streamReader = new StreamReader(dummy, true);
-						text7 = streamReader.ReadToEnd();
+						content = streamReader.ReadToEnd();
 						streamReader.Close();
 						// StreamWriter without an encoding writes UTF-8, with no BOM.
-						streamWriter = new StreamWriter(FileSystem.CurDir() + "\\" + text5);
+						streamWriter = new StreamWriter(FileSystem.CurDir() + "\\" + outputFile);
 						// WriteLine adds a line break on each pass, so the output ends with two
 						// more than the input.
-						streamWriter.WriteLine(text7);
+						streamWriter.WriteLine(content);
 						streamWriter.Close();
 						File.Delete(dummy);
 					}
