@@ -110,9 +110,9 @@ Friend Class ConvertSxParameters_LIB
                 Directory.SetCurrentDirectory(WorkingDirectory)
 
                 Try
-                    Dim SxascicProcess As Process = Process.Start("Sxascii.exe", "/i" & SalesDatas(SalesDatasLoopIndex) & "_P.txt /o" & SalesDatas(SalesDatasLoopIndex) & "_P PAR_P.if")
-                    SxascicProcess.WaitForExit()
-                    SxascicProcess.Close()
+                    Dim SxasciiProcess As Process = Process.Start("Sxascii.exe", "/i" & SalesDatas(SalesDatasLoopIndex) & "_P.txt /o" & SalesDatas(SalesDatasLoopIndex) & "_P PAR_P.if")
+                    SxasciiProcess.WaitForExit()
+                    SxasciiProcess.Close()
                 Catch ex As Exception
                     GenerateErrorFile_FUNC(WorkingDirectory, ex.Message.ToString)
                 End Try
