@@ -264,7 +264,7 @@ namespace FileTrans_Csharp
                 }
                 else if (i >= 44)
                 {
-                    sReturnData += GetEcodingBlankString(str_temp, 54);
+                    sReturnData += GetEncodingBlankString(str_temp, 54);
                 }
                 else
                 {
@@ -282,7 +282,7 @@ namespace FileTrans_Csharp
         /// two-character Chinese name of 4 bytes gets 50 spaces, making 54 bytes. Data already at
         /// or over nCount bytes is returned unchanged.
         /// </summary>
-        private string GetEcodingBlankString(string strData, int nCount)
+        private string GetEncodingBlankString(string strData, int nCount)
         {
             string strResult = "";
             System.Text.Encoding encoding = GetEncodeFromCountry();
